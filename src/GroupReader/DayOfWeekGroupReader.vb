@@ -1,5 +1,4 @@
 Imports M4.ApplicationModel
-Imports M4.ApplicationModel.IGroupReader
 Imports M4LibWpf
 
 

@@ -1,6 +1,5 @@
 Imports M4.ApplicationModel
 Imports M4.ApplicationModel.DataProperties
-Imports M4.ApplicationModel.ICustomSearchParameters
 
 
 Namespace SearchParameters

@@ -2,7 +2,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports M4
 Imports M4.ConversationAdapter
-Imports M4.ConversationAdapter.IVoiceAdapter
 Imports M4View
 Imports M4View.Messaging
 Imports M4ComponentsView
