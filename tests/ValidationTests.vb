@@ -37,4 +37,17 @@ Public Class ValidationTests
         Dim validation As New BothOrNoneIsNullValidation With {.Field1Key = field1Key, .Field2Key = field2Key}
         Assert.Throws(Of Exception)(Sub() validation.Attach(row))
     End Sub
+
+    <Fact>
+    Public Sub ExcludeStringFlagsTheExcludedTextInAnyCase()
+        Dim validation As New ExcludeStringValidation With {.ExcludedString = "N/A", .Message = "[FieldName] must not be N/A"}
+        validation.Attach(start)
+        Assert.Empty(Messages(start))
+
+        start.FieldValue.Value = "n/a"
+        Assert.Equal({"Start must not be N/A"}, Messages(start))
+
+        start.FieldValue.Value = "2024"
+        Assert.Empty(Messages(start))
+    End Sub
 End Class

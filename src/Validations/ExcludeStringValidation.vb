@@ -88,7 +88,7 @@ Namespace Validations
                 If Me.Message = "" Then
                     resultMessage = "String is invalid."
                 Else
-                    resultMessage = Me.Message
+                    resultMessage = Me.Message.Replace("[FieldName]", EmployField.AccessField.Header)
                 End If
 
                 ' The result is cached, so the same instance is added and removed, and NoSaving is
