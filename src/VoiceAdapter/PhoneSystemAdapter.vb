@@ -41,10 +41,10 @@ Namespace VoiceAdapter
 #Region "Commands"
 
         Public Function Dial(ByVal callingNumber As String, ByVal calledNumber As String) As String
-            Dim callID As String = ""
+            ' Calls are never removed, so the count gives each call a new ID.
+            Dim callID As String = (Calls.Count + 1).ToString()
 
             ' The call is stored as Dialing before Outgoing is raised, so handlers already see it.
-            ' Dictionary.Add throws if the ID is already tracked.
             Calls.Add(callID, CallState.Dialing)
 
             RaiseEvent Outgoing(callID, callingNumber, calledNumber)
@@ -53,8 +53,21 @@ Namespace VoiceAdapter
         End Function
 
         ''' <summary>
-        ''' Only checks preconditions: the call must be known and in the Incoming state. The stored
-        ''' state is left unchanged.
+        ''' The phone system reports an incoming call: it is stored as Incoming under a new ID
+        ''' before Incoming is raised.
+        ''' </summary>
+        Public Function ReceiveCall(ByVal callingNumber As String, ByVal calledNumber As String) As String
+            Dim callID As String = (Calls.Count + 1).ToString()
+
+            Calls.Add(callID, CallState.Incoming)
+
+            RaiseEvent Incoming(callID, callingNumber, calledNumber)
+
+            Return callID
+        End Function
+
+        ''' <summary>
+        ''' The call must be known and in the Incoming state; it is then Established.
         ''' </summary>
         Public Sub PickUp(ByVal callID As String)
             If Not Calls.ContainsKey(callID) Then
@@ -64,11 +77,14 @@ Namespace VoiceAdapter
             If Not Calls(callID) = CallState.Incoming Then
                 Throw New Exception("Picking up while call state is not incoming.")
             End If
+
+            Calls(callID) = CallState.Established
+            RaiseEvent Established(callID)
         End Sub
 
         ''' <summary>
-        ''' Throws if the call is unknown or already in the Clear state. The stored state is not
-        ''' changed here.
+        ''' Throws if the call is unknown or already in the Clear state; otherwise the call is
+        ''' Clear.
         ''' </summary>
         Public Sub Clear(ByVal callID As String)
             If Not Calls.ContainsKey(callID) Then
@@ -78,6 +94,9 @@ Namespace VoiceAdapter
             If Calls(callID) = CallState.Clear Then
                 Throw New Exception("Clearing while call state is cleared.")
             End If
+
+            Calls(callID) = CallState.Clear
+            RaiseEvent Cleared(callID)
         End Sub
 
 #End Region
