@@ -15,6 +15,7 @@ Public Class ClientsEmployControl
 
 	Public Sub New()
 		InitializeComponent()
+		Me.DataContext = Me
 	End Sub
 
 
@@ -23,7 +24,7 @@ Public Class ClientsEmployControl
 	''' The host assigns the row to show. Only the last assigned view is kept, and the getter
 	''' returns it as given.
 	''' </summary>
-	Public Property View As EmployRowView Implements M4ComponentsView.EmployComponents.IEmployRowComponent.View
+	Public Property Client As EmployRowView Implements M4ComponentsView.EmployComponents.IEmployRowComponent.View
 		Get
 			Return Me._Client
 		End Get
