@@ -102,16 +102,9 @@ Namespace M4.EmployModel
         End Property
     End Class
 
-    ''' <summary>A validation of a whole row; the host attaches it with Attach.</summary>
-    Public MustInherit Class NodeValidation
+    ''' <summary>What the host's row and field validations share.</summary>
+    Public MustInherit Class Validation
         Implements INotifyPropertyChanged
-
-        Public Property EmployRow As EmployRow
-
-        Public Sub Attach(row As EmployRow)
-            EmployRow = row
-            Validate()
-        End Sub
 
         Protected MustOverride Sub Validate()
 
@@ -122,23 +115,27 @@ Namespace M4.EmployModel
         End Sub
     End Class
 
+    ''' <summary>A validation of a whole row; the host attaches it with Attach.</summary>
+    Public MustInherit Class NodeValidation
+        Inherits Validation
+
+        Public Property EmployRow As EmployRow
+
+        Public Sub Attach(row As EmployRow)
+            EmployRow = row
+            Validate()
+        End Sub
+    End Class
+
     ''' <summary>A validation of one field; the host attaches it with Attach.</summary>
     Public MustInherit Class FieldValidation
-        Implements INotifyPropertyChanged
+        Inherits Validation
 
         Public Property EmployField As EmployField
 
         Public Sub Attach(field As EmployField)
             EmployField = field
             Validate()
-        End Sub
-
-        Protected MustOverride Sub Validate()
-
-        Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-
-        Protected Sub RaisePropertyChanged(propertyName As String)
-            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
         End Sub
     End Class
 End Namespace
