@@ -4,12 +4,6 @@ Imports System.ComponentModel
 Imports System.Globalization
 Imports M4.EmployModel
 
-Namespace M4
-    Public Class M4App
-        Public Shared ReadOnly Property InvariantCulture As CultureInfo = CultureInfo.InvariantCulture
-    End Class
-End Namespace
-
 Namespace M4.ApplicationModel
     Public Class AppModel
     End Class
@@ -56,10 +50,10 @@ Namespace M4.ApplicationModel.DataProperties
         ''' </summary>
         Public Sub Test(value As Object, isRequired As Boolean)
             If TypeOf value Is Date Then Return
-            Dim text As String = Convert.ToString(value, M4App.InvariantCulture)
+            Dim text As String = Convert.ToString(value, CultureInfo.InvariantCulture)
             Dim parsed As Date
             If text = "" AndAlso Not isRequired Then Return
-            If Not Date.TryParse(text, M4App.InvariantCulture, DateTimeStyles.None, parsed) Then
+            If Not Date.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, parsed) Then
                 Throw New FormatException("'" & text & "' is not a date.")
             End If
         End Sub

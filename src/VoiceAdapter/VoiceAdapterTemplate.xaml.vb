@@ -104,7 +104,7 @@ Namespace VoiceAdapter
 
         Private Sub OnIncoming(ByVal callID As String, ByVal callingNumber As String, ByVal calledNumber As String) Handles phoneSystemAdapter.Incoming
             Try
-                Dim call1 = View.OnIncoming(callID.ToString(M4App.InvariantCulture), callingNumber, calledNumber)
+                Dim call1 = View.OnIncoming(callID, callingNumber, calledNumber)
                 ' NewCall is raised only after the view has recorded the call, so a failure in the
                 ' view suppresses the event.
                 RaiseEvent NewCall(call1)
@@ -132,7 +132,7 @@ Namespace VoiceAdapter
         End Sub
         Private Sub OnCleared(ByVal callID As String) Handles phoneSystemAdapter.Cleared
             Try
-                Dim call1 = View.OnCleared(callID.ToString(M4App.InvariantCulture), True)
+                Dim call1 = View.OnCleared(callID, True)
                 RaiseEvent CallCleared(call1)
             Catch ex As CallNotFoundException
                 MessageView.Show("Clearing: No call found. CallID: " & callID, MessageSeverity.Warning)
@@ -147,9 +147,9 @@ Namespace VoiceAdapter
             Else
                 View.NumberToCall = ExtractNumber(callData.Number)
                 If View.NumberToCall <> "" Then
-                    ' The Dial result, as a string, becomes the CallID and the key under which
+                    ' The ID that Dial returns becomes the CallID and the key under which
                     ' this call data is stored.
-                    callData.CallID = phoneSystemAdapter.Dial(View.PhoneNumber, View.NumberToCall).ToString(M4App.InvariantCulture)
+                    callData.CallID = phoneSystemAdapter.Dial(View.PhoneNumber, View.NumberToCall)
                     View.EmployCallData.Add(callData.CallID, callData)
                 Else
                     ' Nothing is dialled when no digits remain, for example for "ext." or an empty
