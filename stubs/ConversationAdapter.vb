@@ -56,9 +56,9 @@ Namespace M4.ConversationAdapter
     End Class
 
     Public Interface IVoiceAdapter
-        Event NewCall(call1 As VoiceCall)
-        Event CallStateChanged(call1 As VoiceCall)
-        Event CallCleared(call1 As VoiceCall)
+        Event NewCall(voiceCall As VoiceCall)
+        Event CallStateChanged(voiceCall As VoiceCall)
+        Event CallCleared(voiceCall As VoiceCall)
         Sub MakeCall(callData As EmployCallData)
     End Interface
 End Namespace
@@ -100,26 +100,26 @@ Namespace M4ComponentsView.VoiceAdapter
         End Function
 
         Public Function OnEstablished(callID As String) As VoiceCall
-            Dim call1 = FindCall(callID)
-            call1.CallState = CallState.Established
-            Return call1
+            Dim voiceCall = FindCall(callID)
+            voiceCall.CallState = CallState.Established
+            Return voiceCall
         End Function
 
         Public Function OnCleared(callID As String, disconnected As Boolean) As VoiceCall
-            Dim call1 = FindCall(callID)
-            call1.CallState = If(disconnected, CallState.Disconnected, CallState.Clear)
-            Return call1
+            Dim voiceCall = FindCall(callID)
+            voiceCall.CallState = If(disconnected, CallState.Disconnected, CallState.Clear)
+            Return voiceCall
         End Function
 
-        Private Function AddCall(call1 As VoiceCall) As VoiceCall
-            VoiceCalls.Add(call1)
-            Return call1
+        Private Function AddCall(voiceCall As VoiceCall) As VoiceCall
+            VoiceCalls.Add(voiceCall)
+            Return voiceCall
         End Function
 
         Private Function FindCall(callID As String) As VoiceCall
-            Dim call1 = VoiceCalls.FirstOrDefault(Function(c) c.CallID = callID)
-            If call1 Is Nothing Then Throw New CallNotFoundException(callID)
-            Return call1
+            Dim voiceCall = VoiceCalls.FirstOrDefault(Function(c) c.CallID = callID)
+            If voiceCall Is Nothing Then Throw New CallNotFoundException(callID)
+            Return voiceCall
         End Function
     End Class
 End Namespace

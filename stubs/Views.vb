@@ -98,13 +98,13 @@ Namespace M4ComponentsWpf.VoiceAdapter
     Public Class VoiceCallDialog
         Inherits Window
 
-        Public Sub New(call1 As VoiceCall)
-            Title = "Call " & call1.CallID
+        Public Sub New(voiceCall As VoiceCall)
+            Title = "Call " & voiceCall.CallID
             SizeToContent = SizeToContent.WidthAndHeight
             Content = New TextBlock With {
                 .Margin = New Thickness(10),
-                .Text = "Call ID: " & call1.CallID & vbNewLine & "State: " & call1.CallState.ToString() & vbNewLine &
-                        "Calling number: " & call1.CallingNumber & vbNewLine & "Called number: " & call1.CalledNumber}
+                .Text = "Call ID: " & voiceCall.CallID & vbNewLine & "State: " & voiceCall.CallState.ToString() & vbNewLine &
+                        "Calling number: " & voiceCall.CallingNumber & vbNewLine & "Called number: " & voiceCall.CalledNumber}
         End Sub
     End Class
 End Namespace

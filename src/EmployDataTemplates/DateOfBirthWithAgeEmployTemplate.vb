@@ -36,7 +36,7 @@ Public Class DateOfBirthWithAgeEmployTemplate
 
 	Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
-	Private Sub OnValueChanged(ByVal [field] As EmployField, ByVal sender As Object)
+	Private Sub OnValueChanged(ByVal field As EmployField, ByVal sender As Object)
 		RaisePropertyChanged("Age")
 	End Sub
 
@@ -63,12 +63,12 @@ Public Class DateOfBirthWithAgeEmployTemplate
 				Return Nothing
 			Else
 				dateOfBirth = view.EmployField.FieldValue.Value
-				Dim myDate As Date = Date.Now.Date
-				Dim years As Integer = myDate.Year - dateOfBirth.Year
-				If myDate.Month < dateOfBirth.Month Then
+				Dim today As Date = Date.Now.Date
+				Dim years As Integer = today.Year - dateOfBirth.Year
+				If today.Month < dateOfBirth.Month Then
 					years = years - 1
-				ElseIf myDate.Month = dateOfBirth.Month Then
-					If myDate.Day < dateOfBirth.Day Then
+				ElseIf today.Month = dateOfBirth.Month Then
+					If today.Day < dateOfBirth.Day Then
 						years = years - 1
 					End If
 				End If

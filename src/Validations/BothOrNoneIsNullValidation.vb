@@ -132,7 +132,7 @@ Namespace Validations
         ''' Either field changing re-evaluates the pair, because one edit can make both fields valid
         ''' or both invalid.
         ''' </summary>
-        Private Sub OnValueChanged(ByVal [field] As EmployField, sender As Object)
+        Private Sub OnValueChanged(ByVal field As EmployField, sender As Object)
             ' Determine if field values are valid
             ValidateFields()
         End Sub

@@ -77,7 +77,7 @@ Namespace Validations
             AddHandler EmployField.FieldValue.ValueChanged, AddressOf OnValueChanged
         End Sub
 
-        Private Sub OnValueChanged(ByVal [field] As EmployField, sender As Object)
+        Private Sub OnValueChanged(ByVal field As EmployField, sender As Object)
             ' Determine if field value is valid
             ValidateField()
         End Sub

@@ -75,9 +75,9 @@ Namespace VoiceAdapter
             End Try
         End Sub
 
-        Public Event NewCall(ByVal call1 As VoiceCall) Implements IVoiceAdapter.NewCall
-        Public Event CallStateChanged(ByVal call1 As VoiceCall) Implements IVoiceAdapter.CallStateChanged
-        Public Event CallCleared(ByVal call1 As VoiceCall) Implements IVoiceAdapter.CallCleared
+        Public Event NewCall(ByVal voiceCall As VoiceCall) Implements IVoiceAdapter.NewCall
+        Public Event CallStateChanged(ByVal voiceCall As VoiceCall) Implements IVoiceAdapter.CallStateChanged
+        Public Event CallCleared(ByVal voiceCall As VoiceCall) Implements IVoiceAdapter.CallCleared
 
         Private Sub OnShowCallData(sender As Object, e As RoutedEventArgs)
             Try
@@ -89,13 +89,13 @@ Namespace VoiceAdapter
                 Else
                     Return
                 End If
-                Dim call1 As VoiceCall
+                Dim voiceCall As VoiceCall
                 If TypeOf mi.Tag Is VoiceCall Then
-                    call1 = DirectCast(mi.Tag, VoiceCall)
+                    voiceCall = DirectCast(mi.Tag, VoiceCall)
                 Else
                     Return
                 End If
-                Dim dlg As New VoiceCallDialog(call1)
+                Dim dlg As New VoiceCallDialog(voiceCall)
                 dlg.Show()
             Catch ex As Exception
                 MessageView.Show("Show call data failed:" & vbNewLine & ex.Message, ex)
@@ -104,26 +104,26 @@ Namespace VoiceAdapter
 
         Private Sub OnIncoming(ByVal callID As String, ByVal callingNumber As String, ByVal calledNumber As String) Handles phoneSystemAdapter.Incoming
             Try
-                Dim call1 = View.OnIncoming(callID, callingNumber, calledNumber)
+                Dim voiceCall = View.OnIncoming(callID, callingNumber, calledNumber)
                 ' NewCall is raised only after the view has recorded the call, so a failure in the
                 ' view suppresses the event.
-                RaiseEvent NewCall(call1)
+                RaiseEvent NewCall(voiceCall)
             Catch ex As Exception
                 MessageView.Show("Exception in VoiceTestAdapter.OnIncoming:" & vbNewLine & ex.Message, ex)
             End Try
         End Sub
         Private Sub OnOutgoing(ByVal callID As String, ByVal callingNumber As String, ByVal calledNumber As String) Handles phoneSystemAdapter.Outgoing
             Try
-                Dim call1 = View.OnOutgoing(callID, callingNumber, calledNumber)
-                RaiseEvent NewCall(call1)
+                Dim voiceCall = View.OnOutgoing(callID, callingNumber, calledNumber)
+                RaiseEvent NewCall(voiceCall)
             Catch ex As Exception
                 MessageView.Show("Exception in VoiceTestAdapter.OnOutgoing. CallID: " & callID & ":" & vbNewLine & ex.Message, ex)
             End Try
         End Sub
         Private Sub OnEstablished(callID As String) Handles phoneSystemAdapter.Established
             Try
-                Dim call1 = View.OnEstablished(callID)
-                RaiseEvent CallStateChanged(call1)
+                Dim voiceCall = View.OnEstablished(callID)
+                RaiseEvent CallStateChanged(voiceCall)
             Catch ex As CallNotFoundException
                 MessageView.Show("Establishing: No call found. CallID: " & callID, MessageSeverity.Warning)
             Catch ex As Exception
@@ -132,8 +132,8 @@ Namespace VoiceAdapter
         End Sub
         Private Sub OnCleared(ByVal callID As String) Handles phoneSystemAdapter.Cleared
             Try
-                Dim call1 = View.OnCleared(callID, True)
-                RaiseEvent CallCleared(call1)
+                Dim voiceCall = View.OnCleared(callID, True)
+                RaiseEvent CallCleared(voiceCall)
             Catch ex As CallNotFoundException
                 MessageView.Show("Clearing: No call found. CallID: " & callID, MessageSeverity.Warning)
             Catch ex As Exception
