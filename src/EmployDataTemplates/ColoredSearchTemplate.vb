@@ -24,8 +24,7 @@ Public Class ColoredSearchTemplate
 		Dim dictionary As New ResourceDictionary
 		view.CustomView = Me
 		dictionary.Source = New Uri("pack://application:,,,/M4CustomLibrary;component/EmployDataTemplates/FieldTemplates.xaml")
-		Dim tpl As DataTemplate = dictionary("ColoredSearchTemplate")
-		Return tpl
+		Return dictionary("ColoredSearchTemplate")
 	End Function
 
 	''' <summary>
@@ -33,9 +32,7 @@ Public Class ColoredSearchTemplate
 	''' PropertyChanged subscribers.
 	''' </summary>
 	Public Function TemplateCopy() As ITemplate Implements ITemplate.TemplateCopy
-		Dim duplicate As ColoredSearchTemplate = MemberwiseClone()
-
-		Return duplicate
+		Return MemberwiseClone()
 	End Function
 
 	Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged

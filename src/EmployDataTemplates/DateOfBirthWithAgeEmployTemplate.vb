@@ -30,8 +30,7 @@ Public Class DateOfBirthWithAgeEmployTemplate
 		AddHandler view.EmployField.FieldValue.ValueChanged, AddressOf OnValueChanged
 
 		dictionary.Source = New Uri("pack://application:,,,/M4CustomLibrary;component/EmployDataTemplates/FieldTemplates.xaml")
-		Dim tpl As DataTemplate = dictionary("DateOfBirthWithAgeEmployTemplate")
-		Return tpl
+		Return dictionary("DateOfBirthWithAgeEmployTemplate")
 	End Function
 
 	Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged

@@ -170,9 +170,7 @@ Namespace Validations
 
             ' NoSaving is copied when the result is built. Changing it afterwards does not affect
             ' the cached result.
-            Dim result = New ValidationResult(EmployRow.Header, message) With {.NoSaving = NoSaving}
-
-            Return result
+            Return New ValidationResult(EmployRow.Header, message) With {.NoSaving = NoSaving}
         End Function
 
         ' Add results if a is null XOR b is null.
