@@ -2,7 +2,7 @@ Imports M4CustomLibrary.Conditions
 Imports M4CustomLibrary.GroupReader
 Imports M4CustomLibrary.SearchParameters
 
-Public Class JobTests
+Public Class PlugInTests
     <Fact>
     Public Sub AfternoonConditionFollowsTheClock()
         Assert.Equal(Now.TimeOfDay.TotalHours > 12, New AfternoonCondition().MeetsCondition(Nothing, Nothing, Nothing))
